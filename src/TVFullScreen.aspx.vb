@@ -642,7 +642,7 @@ Partial Class DisplaySystem_TVFullScreen
                                             VText.Value = " "
 
                                             If dt.Rows(i)("TDC_TOKENSPEECH") = "Y" Then
-                                                If dt.Rows(0)("PCC_TYPE") = "PB" Then
+                                                If dt.Rows(i)("PCC_TYPE") = "PB" Then
                                                     VText.Value = "Token Number " & dt.Rows(i)("VSN_TOKEN").ToString() & " " & dt.Rows(i)("COUNTERNAME").ToString()
                                                 Else
                                                     VText.Value = "Token Number " & dt.Rows(i)("VSN_TOKEN").ToString()
@@ -700,7 +700,7 @@ Partial Class DisplaySystem_TVFullScreen
                                     If dt.Rows(i)("TDC_PCALLROOM") = "Y" Then
                                         If Not IsDBNull(dt.Rows(i)("TRC_DISPLAYNAME")) Then
                                             strCallData = strCallData + "<div id='ptRoom' class='DispDivRoom'>"
-                                            If dt.Rows(0)("PCC_TYPE") = "PB" Then
+                                            If dt.Rows(i)("PCC_TYPE") = "PB" Then
                                                 strCallData = strCallData + "" + StrConv(dt.Rows(i)("COUNTERNAME").ToString(), VbStrConv.ProperCase)
                                             Else
                                                 strCallData = strCallData + "" + StrConv(dt.Rows(i)("TRC_DISPLAYNAME").ToString(), VbStrConv.ProperCase)
@@ -840,7 +840,7 @@ Partial Class DisplaySystem_TVFullScreen
                         hdnNewMsg.Value = If(IsDBNull(dtTVMsg.Rows(i)("TSC_TEXTMESSAGE")) = True, "", CStr(dtTVMsg.Rows(i)("TSC_TEXTMESSAGE")))
 
                     ElseIf dtTVMsg.Rows(i)("TSC_DISPLAYIN") = "SD" Then
-                        If dtTVMsg.Select("MH_CODE='" + HoCode + "' AND TDN_SLNO='" + strSlno + "'").Count > 0 Then
+                        If dtTVMsg.Rows(i)("MH_CODE").ToString() = HoCode AndAlso dtTVMsg.Rows(i)("TDN_SLNO").ToString() = strSlno Then
                             If dtTVMsg.Rows(i)("TSC_SCHTYPE") = "P" Then
 
                                 If Date.Now >= CDate(dtTVMsg.Rows(i)("TSD_STARTTIME")) And Date.Now <= CDate(dtTVMsg.Rows(i)("TSD_ENDTIME")) Then
@@ -863,7 +863,7 @@ Partial Class DisplaySystem_TVFullScreen
 
                     ElseIf dtTVMsg.Rows(i)("TSC_DISPLAYIN") = "SC" Then
 
-                        If dtTVMsg.Select("MH_CODE='" + HoCode + "'").Count > 0 Then
+                        If dtTVMsg.Rows(i)("MH_CODE").ToString() = HoCode Then
                             If dtTVMsg.Rows(i)("TSC_SCHTYPE") = "P" Then
                                 If Date.Now >= CDate(dtTVMsg.Rows(i)("TSD_STARTTIME")) And Date.Now <= CDate(dtTVMsg.Rows(i)("TSD_ENDTIME")) Then
                                     scrollData.AppendLine("<img src='img/ILoad.gif' style='width:30px;height:29px;' class='scrollbulletin'/>")
@@ -1122,7 +1122,7 @@ Partial Class DisplaySystem_TVFullScreen
 
                     ElseIf dtTVMsg.Rows(x)("TSC_DISPLAYIN") = "SD" Then
 
-                        If dtTVMsg.Select("MH_CODE='" + HoCode + "' AND TDN_SLNO='" + Trim(Request("Slno")) + "'").Count > 0 Then
+                        If dtTVMsg.Rows(x)("MH_CODE").ToString() = HoCode AndAlso dtTVMsg.Rows(x)("TDN_SLNO").ToString() = strSlno Then
                             If dtTVMsg.Rows(x)("TSC_SCHTYPE") = "P" Then
                                 If Date.Now >= CDate(dtTVMsg.Rows(x)("TSD_STARTTIME")) And Date.Now <= CDate(dtTVMsg.Rows(x)("TSD_ENDTIME")) Then
                                     If dtTVMsg.Rows(x)("TSC_FILETYPE") = "F" Then
@@ -1183,7 +1183,7 @@ Partial Class DisplaySystem_TVFullScreen
                     ElseIf dtTVMsg.Rows(x)("TSC_DISPLAYIN") = "SC" Then
 
 
-                        If dtTVMsg.Select("MH_CODE='" + HoCode + "'").Count > 0 Then
+                        If dtTVMsg.Rows(x)("MH_CODE").ToString() = HoCode Then
                             If dtTVMsg.Rows(x)("TSC_SCHTYPE") = "P" Then
                                 If Date.Now >= CDate(dtTVMsg.Rows(x)("TSD_STARTTIME")) And Date.Now <= CDate(dtTVMsg.Rows(x)("TSD_ENDTIME")) Then
 
@@ -1251,7 +1251,7 @@ Partial Class DisplaySystem_TVFullScreen
                 If mediaWindow.InnerHtml = "" Then
                     mediaWindow.Visible = False
                 End If
-                _genFun.RunScript(Me, "$('#videot').css('width','100%');$('#videot').css('height','100%')", True)
+                _genFun.RunScript(Me, "$('#videot').css('width','100%');$('#videot').css('height','100%');", True)
             End If
 
         Catch ex As Exception

@@ -13,6 +13,7 @@ Namespace ASP
     <System.Runtime.CompilerServices.CompilerGlobalScope()>
     Public Class tv_tvfullscreen_aspx
         Inherits DisplaySystem_TVFullScreen
+        Implements System.Web.SessionState.IRequiresSessionState
 
         ''' <summary>
         ''' Shared state is filled by the first instance constructed in the AppDomain and reused by
@@ -297,7 +298,7 @@ Namespace ASP
             ctrl.TemplateControl = Me
             ctrl.ID = "divItemSelection"
             CType(ctrl, IAttributeAccessor).SetAttribute("class", "LGBorder")
-            CType(ctrl, IAttributeAccessor).SetAttribute("style", "height: 500px;" & vbCrLf & "                        overflow: none; margin-top: 15px; margin-right: 10px; margin-left: 5px; margin-top: 1%;" & vbCrLf & "                        border: none;")
+            CType(ctrl, IAttributeAccessor).SetAttribute("style", "height: 500px;" & vbCrLf & "                        overflow: none; margin-right: 10px; margin-left: 5px; margin-top: 1%;" & vbCrLf & "                        border: none;")
             Dim parser As IParserAccessor = ctrl
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    "))
             Return ctrl

@@ -59,7 +59,7 @@
             <asp:UpdatePanel ID="updPanel1" runat="server" UpdateMode="Conditional">
                 <ContentTemplate>
                     <div id="divItemSelection" runat="server" class="LGBorder" style="height: 500px;
-                        overflow: none; margin-top: 15px; margin-right: 10px; margin-left: 5px; margin-top: 1%;
+                        overflow: none; margin-right: 10px; margin-left: 5px; margin-top: 1%;
                         border: none;">
                     </div>
                     <input type="button" id="btnrefreshs" runat="server" style="display: none;" />

@@ -1,0 +1,10 @@
+Namespace Cylaza.Mediware.CAS.Core
+
+    Public Class HospitalSettingsDto
+        Public Property WebImagePath As String = ""
+        Public Property FtpImagePath As String = ""
+        Public Property FtpUserName As String = ""
+        Public Property FtpPassword As String = ""
+    End Class
+
+End Namespace
