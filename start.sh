@@ -13,7 +13,8 @@ if ! su postgres -c "psql -tAc \"SELECT 1 FROM pg_database WHERE datname = 'tvdi
     PGPASSWORD=tvdisplay psql -q -v ON_ERROR_STOP=1 -h 127.0.0.1 -U tvdisplay tvdisplay -f db/schema.sql -f db/sample.sql
 fi
 
-[ -f src/bin/App.dll ] || dotnet build src/App.vbproj -nologo -v:q
+[ -d src/node_modules ] || (cd src && npm ci --no-audit --no-fund)
+dotnet build src/App.vbproj -nologo -v:q
 
 pkill -f fastcgi-mono-server4 2>/dev/null || true
 [ -f "$run/nginx.pid" ] && kill "$(cat "$run/nginx.pid")" 2>/dev/null || true
@@ -21,5 +22,5 @@ sleep 1
 MONO_IOMAP=all nohup fastcgi-mono-server4 /applications=/:"$here/src/" /socket=tcp:127.0.0.1:9000 > "$run/fastcgi.log" 2>&1 &
 sed -e "s|@ROOT@|$here/src|; s|@RUN@|$run|g; s|@STUBS@|$here/stubs|" conf/nginx.conf > "$run/nginx.conf"
 nginx -c "$run/nginx.conf"
-until [ "$(curl -s -o /dev/null -w "%{http_code}" http://127.0.0.1:8080/TV/img/)" = 404 ] && curl -sf -o /dev/null http://127.0.0.1:8080/TV/TVFullScreen.aspx?Slno=0; do sleep 1; done
+until curl -sf -o /dev/null "http://127.0.0.1:8080/TV/TVFullScreen.aspx?Slno=0"; do sleep 1; done
 echo "The TV page is served at http://127.0.0.1:8080/TV/TVFullScreen.aspx"

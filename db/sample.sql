@@ -1,4 +1,5 @@
--- Sample data, dated from the current date. Loading it again starts the sample over.
+-- Sample data, dated from the current date (today's calls stay today's just after midnight too).
+-- Loading it again starts the sample over.
 TRUNCATE display_unit, room, doctor, doctor_leave, visit, patient_call, op_token_call, tv_schedule, hospital_settings RESTART IDENTITY CASCADE;
 
 INSERT INTO display_unit (tdn_slno, mh_code, tdc_type, tdc_ipaddress, tdc_displaytitle, tdn_notokens, tdn_msgscrollduration,
@@ -25,15 +26,15 @@ INSERT INTO visit (mh_code, do_code, cs_code, vsn_token, pt_no) VALUES
 
 INSERT INTO patient_call (mh_code, trc_code, pcc_type, vsn_token, pt_no, pcc_patientname, pcc_pgenderage, pcc_billno, do_code, cs_code, pcd_calltime) VALUES
     ('01', 'R1', 'OP', 99, 'P0999', 'yesterday patient', 'M/70', 'B400', 'D1', 'S1', now() - interval '1 day'),
-    ('01', 'R1', 'OP', 12, 'P1001', 'ravi shankar',  'M/45', 'B501', 'D1', 'S1', now() - interval '5 minutes'),
-    ('01', 'C1', 'PB',  5, 'P1002', 'lakshmi nair',  'F/30', 'B502', NULL, NULL, now() - interval '2 minutes'),
-    ('01', 'R2', 'OP',  7, 'P2001', 'arun das',      'M/60', NULL,   'D2', 'S2', now() - interval '3 minutes'),
-    ('01', 'R3', 'OP',  3, 'P3001', 'meera pillai',  'F/28', NULL,   'D1', 'S3', now() - interval '4 minutes'),
-    ('01', 'L1', 'LR', 21, 'P4001', 'george mathew', 'M/52', NULL,   NULL, NULL, now() - interval '1 minute');
+    ('01', 'R1', 'OP', 12, 'P1001', 'ravi shankar',  'M/45', 'B501', 'D1', 'S1', greatest(now() - interval '5 minutes', current_date)),
+    ('01', 'C1', 'PB',  5, 'P1002', 'lakshmi nair',  'F/30', 'B502', NULL, NULL, greatest(now() - interval '2 minutes', current_date)),
+    ('01', 'R2', 'OP',  7, 'P2001', 'arun das',      'M/60', NULL,   'D2', 'S2', greatest(now() - interval '3 minutes', current_date)),
+    ('01', 'R3', 'OP',  3, 'P3001', 'meera pillai',  'F/28', NULL,   'D1', 'S3', greatest(now() - interval '4 minutes', current_date)),
+    ('01', 'L1', 'LR', 21, 'P4001', 'george mathew', 'M/52', NULL,   NULL, NULL, greatest(now() - interval '1 minutes', current_date));
 
 INSERT INTO op_token_call (mh_code, trc_code, ttn_token, ttn_tokennumber, ttn_noofcalls, ttd_calltime) VALUES
-    ('01', 'P1', 'A-001', 1, 1, now() - interval '6 minutes'),
-    ('01', 'P2', 'A-102', 102, 2, now() - interval '1 minute');
+    ('01', 'P1', 'A-001', 1, 1, greatest(now() - interval '6 minutes', current_date)),
+    ('01', 'P2', 'A-102', 102, 2, greatest(now() - interval '1 minutes', current_date));
 
 INSERT INTO tv_schedule (tsc_displaytype, tsc_textmessage, tsc_filename, tsc_filetype, tsc_displayin, tsc_schtype, tsd_starttime, tsd_endtime, mh_code, tdn_slno) VALUES
     ('TT', 'Welcome to the outpatient department', NULL, NULL, 'AC', 'P', now() - interval '1 day', now() + interval '30 days', NULL, NULL),

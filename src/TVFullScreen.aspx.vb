@@ -619,6 +619,7 @@ Partial Class DisplaySystem_TVFullScreen
                                         strCallData = strCallData + "</td>"
                                         strCallData = strCallData + "</tr>"
                                         strCallData = strCallData + "</table>"
+                                        strCallData = strCallData + "</div>"
                                     End If
 
 
@@ -689,7 +690,6 @@ Partial Class DisplaySystem_TVFullScreen
                                     strCallData = strCallData + "</div>"
 
                                     If dt.Rows(i)("TDC_PID") = "Y" Or dt.Rows(i)("TDC_PNAME") = "Y" Or dt.Rows(i)("TDC_PGENDERAGE") = "Y" Then
-                                        strCallData = strCallData + "<div id='' style='float:left;' class='PatientNameDiv'>"
 
 
                                         strCallData = strCallData + "</div>"

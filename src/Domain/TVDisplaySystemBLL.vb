@@ -20,7 +20,7 @@ Namespace Cylaza.Mediware.CAS.Domain
             ' The unit's TDN_NOTOKENS newest calls, oldest of them first: the page announces the last row it draws.
             Return FillTable("SELECT * FROM (SELECT d.tdn_notokens, d.tdc_tokenview, d.tdc_tokenspeech, d.tdc_pcallroom, d.tdc_pid, d.tdc_pname, d.tdc_pgenderage, " &
                 "d.tdc_pphoto, d.tdc_doctorview, d.tdc_opnexttokenview, d.tdc_billno, c.pcn_slno, c.pcc_type, c.vsn_token, c.pt_no, c.pcc_patientname, " &
-                "c.pcc_pgenderage, c.ptc_patientimagename, c.pcc_billno, r.trc_displayname, r.trc_countername AS countername, doc.doc_name, c.do_code, c.cs_code, " &
+                "c.pcc_pgenderage, c.ptc_patientimagename, c.pcc_billno, r.trc_displayname, r.trc_countername AS countername, doc.doc_name, coalesce(c.do_code, '') AS do_code, c.cs_code, " &
                 "to_char(c.pcd_calltime, 'DD/MM/YYYY') AS calltime, c.pcd_calltime " &
                 "FROM patient_call c JOIN room r ON r.trc_code = c.trc_code JOIN display_unit d ON d.tdn_slno = r.tdn_slno " &
                 "LEFT JOIN doctor doc ON doc.do_code = c.do_code " &
