@@ -16,10 +16,11 @@ fi
 [ -d src/node_modules ] || (cd src && npm ci --no-audit --no-fund)
 dotnet build src/App.vbproj -nologo -v:q
 
-pkill -f fastcgi-mono-server4 2>/dev/null || true
+[ -f "$run/fastcgi.pid" ] && kill "$(cat "$run/fastcgi.pid")" 2>/dev/null || true
 [ -f "$run/nginx.pid" ] && kill "$(cat "$run/nginx.pid")" 2>/dev/null || true
 sleep 1
 MONO_IOMAP=all nohup fastcgi-mono-server4 /applications=/:"$here/src/" /socket=tcp:127.0.0.1:9000 > "$run/fastcgi.log" 2>&1 &
+echo $! > "$run/fastcgi.pid"
 sed -e "s|@ROOT@|$here/src|; s|@RUN@|$run|g; s|@STUBS@|$here/stubs|" conf/nginx.conf > "$run/nginx.conf"
 nginx -c "$run/nginx.conf"
 until curl -sf -o /dev/null "http://127.0.0.1:8080/TV/TVFullScreen.aspx?Slno=0"; do sleep 1; done

@@ -1820,6 +1820,7 @@ Partial Class DisplaySystem_TVFullScreen
                                     strCallData = strCallData + "</div>"
 
                                 End If
+                                strCallData = strCallData + "</div>"
                                 strCallData = strCallData + "<div class='divTvNormal' style='height:5px;background-color:white;'></div>"
                             Else
                                 If doctortokenview = "Y" Then
