@@ -14,7 +14,7 @@ Partial Class DisplaySystem_TVFullScreen
     Dim needSound As Boolean = False
 
     Protected Sub Page_Load(sender As Object, e As System.EventArgs) Handles Me.Load
-        If IsNothing(Session("UserCode")) Or IsNothing(Session("HoCode")) Then
+        If Session("UserCode") = "" Or Session("HoCode") = "" Then
 
 
             If Not IsNothing(Request("verificationcode")) Then
@@ -23,7 +23,7 @@ Partial Class DisplaySystem_TVFullScreen
                     retData = _genFun.GetDecriptData(Trim(Request("verificationcode")), "A")
                     Session("UserCode") = Trim(Left(retData, 4))
                     Session("HoCode") = Trim(Right(retData, 2))
-                    If IsNothing(Session("UserCode")) OrElse IsNothing(Session("HoCode")) Then
+                    If Session("UserCode") = "" OrElse Session("HoCode") = "" Then
                         _genFun.RunScript(Me, "ShowError('Error','Failed to load from direct url');", True)
                         Return
                     End If
@@ -754,7 +754,7 @@ Partial Class DisplaySystem_TVFullScreen
                 End If
                 _dt.Clear()
                 _dt = _TVDisplayBll.LoadDisplayUnit(Session("HoCode"), strSlno)
-                If _dt.Rows(0)("TDC_SCROLLNEWS") = "Y" Then
+                If _dt.Rows.Count > 0 AndAlso _dt.Rows(0)("TDC_SCROLLNEWS") = "Y" Then
 
                     divScroller.Visible = True
                     divScroller1.Visible = True
@@ -961,6 +961,7 @@ Partial Class DisplaySystem_TVFullScreen
 
             Dim i As Integer = 0
             For i = 0 To dtLeave.Rows.Count - 1
+                strDept = ""
                 If Not IsDBNull(dtLeave.Rows(i)("dpc_desc")) AndAlso dtLeave.Rows(i)("dpc_desc") <> "" Then
                     strDept = StrConv(dtLeave.Rows(i)("dpc_desc"), VbStrConv.ProperCase)
                 End If
@@ -1082,7 +1083,7 @@ Partial Class DisplaySystem_TVFullScreen
                                     ElseIf strURL.Contains("iframe") Then
                                         mediaWindow.InnerHtml = strURL
                                     Else
-                                        mediaWindow.InnerHtml = "<iframe id='videot'  src='" + strURL & "&loop=1&autoplay=1&controls=1' frameborder='0' allowfullscreen></iframe>"
+                                        mediaWindow.InnerHtml = "<iframe id='videot'  src='" + strURL & "?loop=1&autoplay=1&controls=1' frameborder='0' allowfullscreen></iframe>"
                                     End If
 
                                 End If
@@ -1111,7 +1112,7 @@ Partial Class DisplaySystem_TVFullScreen
                                     ElseIf strURL.Contains("iframe") Then
                                         mediaWindow.InnerHtml = strURL
                                     Else
-                                        mediaWindow.InnerHtml = "<iframe id='videot' src='" + strURL & "&loop=1&autoplay=1&controls=1' frameborder='0' allowfullscreen></iframe>"
+                                        mediaWindow.InnerHtml = "<iframe id='videot' src='" + strURL & "?loop=1&autoplay=1&controls=1' frameborder='0' allowfullscreen></iframe>"
                                     End If
 
                                 End If
@@ -1141,7 +1142,7 @@ Partial Class DisplaySystem_TVFullScreen
                                         ElseIf strURL.Contains("iframe") Then
                                             mediaWindow.InnerHtml = strURL
                                         Else
-                                            mediaWindow.InnerHtml = "<iframe id='videot' src='" + strURL & "&loop=1&autoplay=1&controls=1' frameborder='0' allowfullscreen></iframe>"
+                                            mediaWindow.InnerHtml = "<iframe id='videot' src='" + strURL & "?loop=1&autoplay=1&controls=1' frameborder='0' allowfullscreen></iframe>"
                                         End If
 
                                     End If
@@ -1169,7 +1170,7 @@ Partial Class DisplaySystem_TVFullScreen
                                         ElseIf strURL.Contains("iframe") Then
                                             mediaWindow.InnerHtml = strURL
                                         Else
-                                            mediaWindow.InnerHtml = "<iframe id='videot'  src='" + strURL & "&loop=1&autoplay=1&controls=1' frameborder='0' allowfullscreen></iframe>"
+                                            mediaWindow.InnerHtml = "<iframe id='videot'  src='" + strURL & "?loop=1&autoplay=1&controls=1' frameborder='0' allowfullscreen></iframe>"
                                         End If
 
                                     End If
@@ -1207,7 +1208,7 @@ Partial Class DisplaySystem_TVFullScreen
                                         ElseIf strURL.Contains("iframe") Then
                                             mediaWindow.InnerHtml = strURL
                                         Else
-                                            mediaWindow.InnerHtml = "<iframe id='videot' src='" + strURL & "&loop=1&autoplay=1&controls=1' frameborder='0' allowfullscreen></iframe>"
+                                            mediaWindow.InnerHtml = "<iframe id='videot' src='" + strURL & "?loop=1&autoplay=1&controls=1' frameborder='0' allowfullscreen></iframe>"
                                         End If
 
                                     End If
@@ -1235,7 +1236,7 @@ Partial Class DisplaySystem_TVFullScreen
                                         ElseIf strURL.Contains("iframe") Then
                                             mediaWindow.InnerHtml = strURL
                                         Else
-                                            mediaWindow.InnerHtml = "<iframe id='videot' src='" + strURL & "&loop=1&autoplay=1&controls=1' frameborder='0' allowfullscreen></iframe>"
+                                            mediaWindow.InnerHtml = "<iframe id='videot' src='" + strURL & "?loop=1&autoplay=1&controls=1' frameborder='0' allowfullscreen></iframe>"
                                         End If
 
                                     End If
@@ -1473,7 +1474,7 @@ Partial Class DisplaySystem_TVFullScreen
                     mediaWindow.Style.Add("height", strVideoHeight + "%")
                     mediaWindow.Style.Add("width", strVideoWidth + "%")
                     divItemSelection.Style.Add("Position", "absolute")
-                    divItemSelection.Style.Add("margin-top", strVideoWidth + "%")
+                    divItemSelection.Style.Add("margin-top", strVideoHeight + "vh")
                     divItemSelection.Style.Add("width", "99%")
                     Dim divDataheight As Integer = 0
                     divDataheight = (50 - Val(strVideoHeight))
@@ -1518,7 +1519,7 @@ Partial Class DisplaySystem_TVFullScreen
                     mediaWindow.Style.Add("height", strVideoHeight + "%")
                     mediaWindow.Style.Add("width", strVideoWidth + "%")
                     divItemSelection.Style.Add("Position", "absolute")
-                    divItemSelection.Style.Add("margin-top", strVideoWidth + "%")
+                    divItemSelection.Style.Add("margin-top", strVideoHeight + "vh")
                     divItemSelection.Style.Add("width", "99%")
                     Dim divDataheight As Integer = 0
                     divDataheight = (50 - Val(strVideoHeight))

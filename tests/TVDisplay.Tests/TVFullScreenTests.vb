@@ -96,13 +96,24 @@ Public Class TVFullScreenTests
     End Sub
 
     <Fact>
-    Public Sub CodeThatDoesNotDecryptShowsNoCallsAndLogsTheError()
+    Public Sub CodeThatDoesNotDecryptIsRefusedAndTheRightCodeStillSignsIn()
+        Dim strPage As String = GetPage("?Slno=2&type=OP&verificationcode=bm90LWEtY29kZQ%3D%3D")
+        Assert.Contains("ShowError('Error','Failed to load from direct url');", strPage)
+        Assert.DoesNotContain("Mary Thomas", ItemSelection(strPage))
+        Assert.Contains("Dr.Mary Thomas", ItemSelection(GetPage("?Slno=2&type=OP&verificationcode=" & strVerificationCode)))
+    End Sub
+
+    ' Job 13: a fill method's exception reaches the page and the log
+    <Fact>
+    Public Sub FillMethodErrorIsShownAndLogged()
         Dim strLog As String = IO.Path.Combine(strRoot, "src", "App_Data", "ErrorLog.txt")
         Dim lngLogLength As Long = If(IO.File.Exists(strLog), New IO.FileInfo(strLog).Length, 0)
-        Dim strPage As String = GetPage("?Slno=2&type=OP&verificationcode=bm90LWEtY29kZQ%3D%3D")
-        Assert.DoesNotContain("Mary Thomas", ItemSelection(strPage))
-        ' Job 13: the fill method's exception reaches the page and the log
-        Assert.Contains("ShowError('Error','There is no row at position 0.');", strPage)
+        RunSql("REVOKE SELECT ON patient_call FROM tvdisplay")
+        Try
+            Assert.Contains("ShowError('Error','42501: permission denied for table patient_call');", GetPage())
+        Finally
+            RunSql("GRANT SELECT ON patient_call TO tvdisplay")
+        End Try
         Assert.Contains("Method : fillGrid", IO.File.ReadAllText(strLog).Substring(CInt(lngLogLength)))
     End Sub
 
@@ -221,6 +232,8 @@ Public Class TVFullScreenTests
         Assert.Contains("<source src='/Media/PatientDocs/TVVideo/welcome.mp4' >", GetPage())
         RunSql("UPDATE tv_schedule SET tsc_filetype = 'U', tsc_filename = 'http://localhost/clip?v=1' WHERE tsc_filename IS NOT NULL")
         Assert.Contains("<iframe id='videot'  src='http://localhost/clip?v=1&loop=1&autoplay=1&controls=1'", GetPage())
+        RunSql("UPDATE tv_schedule SET tsc_filename = 'http://localhost/clip' WHERE tsc_filename IS NOT NULL")
+        Assert.Contains("<iframe id='videot'  src='http://localhost/clip?loop=1&autoplay=1&controls=1'", GetPage())
     End Sub
 
     ' Job 12
