@@ -32,12 +32,8 @@ Namespace ASP
             ' instances reuse the Shared copies.
             If Not __initialized Then
                 __stringResource = Me.ReadStringResource()
-                ' New String(1) {} holds two entries, index 0 and index 1. Editing either file
-                ' makes ASP.NET rebuild the page.
-                Dim dependencies As String() = New String(1) {}
-                dependencies(0) = "~/TV/TVFullScreen.aspx"
-                dependencies(1) = "~/TV/TVFullScreen.aspx.vb"
-                __fileDependencies = GetWrappedFileDependencies(dependencies)
+                ' Editing either file makes ASP.NET rebuild the page.
+                __fileDependencies = GetWrappedFileDependencies(New String() {"~/TV/TVFullScreen.aspx", "~/TV/TVFullScreen.aspx.vb"})
                 __initialized = True
             End If
             ' ScriptTimeout is in seconds, so 30,000,000 s is about 347 days. ASP.NET applies it
@@ -57,8 +53,7 @@ Namespace ASP
 
         <DebuggerNonUserCode()>
         Private Function __BuildControl__control3() As HtmlTitle
-            Dim ctrl As New HtmlTitle()
-            Return ctrl
+            Return New HtmlTitle()
         End Function
 
         ''' <summary>
@@ -675,9 +670,8 @@ Namespace ASP
             ctrl.ID = "plhldr"
             ' divScroller and divData are created inside the uplDetail template. Their fields are
             ' therefore assigned only when UpdatePanel instantiates that template.
-            Dim scroller As HtmlGenericControl = __BuildControldivScroller()
             Dim parser As IParserAccessor = ctrl
-            parser.AddParsedSubObject(scroller)
+            parser.AddParsedSubObject(__BuildControldivScroller())
             Return ctrl
         End Function
 
