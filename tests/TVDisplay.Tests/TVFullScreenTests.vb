@@ -80,7 +80,6 @@ Public Class TVFullScreenTests
         Return Regex.Match(strPage, "id=""divData""(.*?)</div>", RegexOptions.Singleline).Groups(1).Value
     End Function
 
-    ' Job 1
     <Fact>
     Public Sub DisplayIsFoundByTheClientAddress()
         Dim strList As String = ItemSelection(GetPage())
@@ -89,7 +88,6 @@ Public Class TVFullScreenTests
         Assert.Contains("Dr.Mary Thomas", ItemSelection(GetPage()))
     End Sub
 
-    ' Job 2
     <Fact>
     Public Sub DisplayNamedInTheUrlIsSignedInByItsCode()
         Assert.Contains("Dr.Mary Thomas", ItemSelection(GetPage("?Slno=2&type=OP&verificationcode=" & strVerificationCode)))
@@ -103,7 +101,6 @@ Public Class TVFullScreenTests
         Assert.Contains("Dr.Mary Thomas", ItemSelection(GetPage("?Slno=2&type=OP&verificationcode=" & strVerificationCode)))
     End Sub
 
-    ' Job 13: a fill method's exception reaches the page and the log
     <Fact>
     Public Sub FillMethodErrorIsShownAndLogged()
         Dim strLog As String = IO.Path.Combine(strRoot, "src", "App_Data", "ErrorLog.txt")
@@ -117,7 +114,6 @@ Public Class TVFullScreenTests
         Assert.Contains("Method : fillGrid", IO.File.ReadAllText(strLog).Substring(CInt(lngLogLength)))
     End Sub
 
-    ' Job 3
     <Fact>
     Public Sub StandardLayoutShowsTodaysCallsWithTheirRoomOrCounter()
         Dim strList As String = ItemSelection(GetPage())
@@ -142,14 +138,12 @@ Public Class TVFullScreenTests
         Assert.Contains("$('#infodiv').show();$('#divItemSelection').hide();", GetPage())
     End Sub
 
-    ' Job 4
     <Fact>
     Public Sub DoctorLayoutShowsRoomDoctorAndToken()
         _strForwardedFor = "127.0.0.2"
         Assert.Matches("OPD ROOM.*DOCTOR.*TOKEN.*Room 2.*Dr.Mary Thomas.*'DispTokenID'>7<", ItemSelection(GetPage()))
     End Sub
 
-    ' Job 5
     <Fact>
     Public Sub NextPatientsLayoutShowsTheDoctorsWaitingPatients()
         _strForwardedFor = "127.0.0.3"
@@ -158,14 +152,12 @@ Public Class TVFullScreenTests
         Assert.DoesNotContain("'npnumber'>3<", strList)
     End Sub
 
-    ' Job 6
     <Fact>
     Public Sub LabResultLayoutShowsTheOneCall()
         _strForwardedFor = "127.0.0.4"
         Assert.Matches("Next Lab Result Delivery.*'DispTokenIDForLR'>21<.*P4001.*George Mathew.*M/52", ItemSelection(GetPage()))
     End Sub
 
-    ' Job 7
     <Fact>
     Public Sub ReceptionDisplayShowsTokenNumbersWithTheirRoom()
         _strForwardedFor = "127.0.0.5"
@@ -174,7 +166,6 @@ Public Class TVFullScreenTests
         Assert.Contains("value=""Token Number   1 0 2""", strPage)
     End Sub
 
-    ' Job 8
     <Fact>
     Public Sub HeaderAndLayoutFollowTheUnitsSettings()
         Dim strPage As String = GetPage()
@@ -186,7 +177,6 @@ Public Class TVFullScreenTests
         Assert.DoesNotContain("id=""divTitle""", GetPage())
     End Sub
 
-    ' Job 9
     <Fact>
     Public Sub NewsTickerShowsTheMessagesScheduledForThisDisplayNow()
         Dim strPage As String = GetPage()
@@ -217,7 +207,6 @@ Public Class TVFullScreenTests
         Assert.DoesNotContain("is on leave today", strPage)
     End Sub
 
-    ' Job 10
     <Fact>
     Public Sub DoctorsOnLeaveTodayScroll()
         Dim strPage As String = GetPage()
@@ -226,7 +215,6 @@ Public Class TVFullScreenTests
         Assert.Contains("$('#divScroller1').newsTicker({ base: {time: 25000 } });", strPage)
     End Sub
 
-    ' Job 11
     <Fact>
     Public Sub VideoWindowPlaysTheScheduledFileOrUrl()
         Assert.Contains("<source src='/Media/PatientDocs/TVVideo/welcome.mp4' >", GetPage())
@@ -236,7 +224,6 @@ Public Class TVFullScreenTests
         Assert.Contains("<iframe id='videot'  src='http://localhost/clip?loop=1&autoplay=1&controls=1'", GetPage())
     End Sub
 
-    ' Job 12
     <Fact>
     Public Sub RefreshShowsAndAnnouncesANewCall()
         Dim strPage As String = GetPage()
